@@ -52,6 +52,9 @@ Partial Class Ribbon1
         Me.ButtonSetDatabase = Me.Factory.CreateRibbonButton
         Me.Group4 = Me.Factory.CreateRibbonGroup
         Me.ButtonSound = Me.Factory.CreateRibbonButton
+        Me.CheckBoxPlayNotificationSound = Me.Factory.CreateRibbonCheckBox
+        Me.ButtonSetSound = Me.Factory.CreateRibbonButton
+        Me.ButtonTestSound = Me.Factory.CreateRibbonButton
         Me.Group2 = Me.Factory.CreateRibbonGroup
         Me.CheckBoxHideCounterSlidesAfterIdleTime = Me.Factory.CreateRibbonCheckBox
         Me.ComboBoxHideAfterSeconds = Me.Factory.CreateRibbonComboBox
@@ -145,6 +148,9 @@ Partial Class Ribbon1
         'Group4
         '
         Me.Group4.Items.Add(Me.ButtonSound)
+        Me.Group4.Items.Add(Me.CheckBoxPlayNotificationSound)
+        Me.Group4.Items.Add(Me.ButtonSetSound)
+        Me.Group4.Items.Add(Me.ButtonTestSound)
         Me.Group4.Label = "Sound"
         Me.Group4.Name = "Group4"
         '
@@ -155,6 +161,21 @@ Partial Class Ribbon1
         Me.ButtonSound.Name = "ButtonSound"
         Me.ButtonSound.OfficeImageId = "AudioInsert"
         Me.ButtonSound.ShowImage = True
+        '
+        'CheckBoxPlayNotificationSound
+        '
+        Me.CheckBoxPlayNotificationSound.Label = "Play notification sound"
+        Me.CheckBoxPlayNotificationSound.Name = "CheckBoxPlayNotificationSound"
+        '
+        'ButtonSetSound
+        '
+        Me.ButtonSetSound.Label = "Set sound"
+        Me.ButtonSetSound.Name = "ButtonSetSound"
+        '
+        'ButtonTestSound
+        '
+        Me.ButtonTestSound.Label = "Test"
+        Me.ButtonTestSound.Name = "ButtonTestSound"
         '
         'Group2
         '
@@ -271,4 +292,7 @@ Partial Class Ribbon1
     Friend WithEvents Group4 As Microsoft.Office.Tools.Ribbon.RibbonGroup
     Friend WithEvents ComboBoxCurrentValue As Microsoft.Office.Tools.Ribbon.RibbonComboBox
     Friend WithEvents ButtonSound As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents CheckBoxPlayNotificationSound As Microsoft.Office.Tools.Ribbon.RibbonCheckBox
+    Friend WithEvents ButtonSetSound As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents ButtonTestSound As Microsoft.Office.Tools.Ribbon.RibbonButton
 End Class

@@ -1,0 +1,26 @@
+''' <summary>Job 1: PowerPoint loads the add-in.</summary>
+<Collection("Host")>
+Public Class LoadTests
+    Private ReadOnly Host As Host
+
+    Public Sub New(host As Host)
+        Me.Host = host
+    End Sub
+
+    <Fact>
+    Public Sub LoadFillsTheListsLogsTheStartAndKeepsTheLicenceRefusal()
+        Assert.Equal("off 0 0-1", Host.RibbonAtLoad("ComboBoxMinimum"))
+        Assert.Equal("off 99 1-99", Host.RibbonAtLoad("ComboBoxMaximum"))
+        Assert.Equal("off 0 0-99", Host.RibbonAtLoad("ComboBoxCurrentValue"))
+        Assert.Equal("off 10 1-180", Host.RibbonAtLoad("ComboBoxHideAfterSeconds"))
+        Assert.Equal("off False", Host.RibbonAtLoad("CheckBoxUseAsCounter"))
+        Assert.Equal("off", Host.RibbonAtLoad("ButtonTestSound"))
+        Assert.Equal("on", Host.RibbonAtLoad("ButtonMiscAbout"))
+        Assert.Equal(_ProgramGroupName.ToUpper(), Host.Ribbon.TabCounterPoint.Label)
+        Assert.Equal({_ProgramName & ": License problem or period expired."}, Host.LoadMessages)
+        Dim log = Host.Log()
+        Assert.Contains("Starting " & _ProgramName, log)
+        Assert.Contains("License problem or period expired.", log)
+        Assert.Contains("Startup finished", log)
+    End Sub
+End Class
