@@ -287,6 +287,19 @@ Public NotInheritable Class CP10
 
     End Function
 
+    Private Sub Application_WindowActivate(Pres As PowerPoint.Presentation, Wn As PowerPoint.DocumentWindow) Handles Application.WindowActivate
+        Try
+            _PresentationProperties = New CounterPointPresentation(Pres)
+            _PresentationProperties.LoadToRibbon()
+            SetControls()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, _ProgramName)
+        End Try
+
+    End Sub
+    Private Sub Application_WindowSelectionChange(Sel As PowerPoint.Selection) Handles Application.WindowSelectionChange
+        SetControls()
+    End Sub
     Private Sub Application_SlideShowBegin(Wn As PowerPoint.SlideShowWindow) Handles Application.SlideShowBegin
         Try
             If _PresentationProperties IsNot Nothing Then
@@ -317,6 +330,7 @@ Public NotInheritable Class CP10
                                 End If
                             Next ' p
                         Next ' s
+                        .BeginSlideShow()
                         ' The counter starts either at its minimum or at the stored database
                         ' value, never both. The database is read only when the file exists.
                         If .ResetCounterWhenSlideShowStarts = True Then
@@ -437,6 +451,7 @@ Public NotInheritable Class CP10
                         tmrCounterIdle.Stop()
                         tmrCounterIdle.Dispose()
                     End If ' Not tmrCounterIdle Is Nothing
+                    .EndSlideShow()
                     If .CounterPointEnabled Then
                         ' Restored only under the same CounterPointEnabled check under which it
                         ' was recorded. Otherwise SlideShow_SaveState could hold a value from an
@@ -827,7 +842,7 @@ Public NotInheritable Class CP10
             Try
                 PresentationProperties.CounterValue = Counter
                 Parent.JumpToFirstCounterSlide()
-                _PresentationProperties.PlayNotification()
+                PresentationProperties.PlayNotification()
             Catch ex As Exception
             Finally
             End Try

@@ -698,6 +698,7 @@ Public Class CounterPointPresentation
             .HideCounterSlidesAfterIdleTime = HideCounterSlidesAfterIdleTime()
             .HideCounterSlidesAfter = HideCounterSlidesAfter()
             .OnUpdateJumpToFirstCounterSlide = OnUpdateJumpToFirstCounterSlide()
+            .PlayNotificationSound = PlayNotificationSound()
 
         End With
 

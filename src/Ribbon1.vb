@@ -144,6 +144,12 @@ Public Class Ribbon1
         End Set
     End Property
 
+    Public WriteOnly Property PlayNotificationSound As Boolean
+        Set(value As Boolean)
+            Me.CheckBoxPlayNotificationSound.Checked() = value
+        End Set
+    End Property
+
     Private Sub CheckBoxUseAsCounter_Click(sender As Object, e As RibbonControlEventArgs) Handles CheckBoxUseAsCounter.Click
 
         If _PresentationProperties IsNot Nothing AndAlso _ShapeProperties IsNot Nothing Then
@@ -192,6 +198,14 @@ Public Class Ribbon1
     Private Sub CheckBoxResetCounterAtSlideShowStart_Click(sender As Object, e As RibbonControlEventArgs) Handles CheckBoxResetCounterAtSlideShowStart.Click
 
         If _PresentationProperties IsNot Nothing Then _PresentationProperties.ResetCounterWhenSlideShowStarts() = Me.CheckBoxResetCounterAtSlideShowStart.Checked()
+
+        Me.EventHandler.SetControls()
+
+    End Sub
+
+    Private Sub CheckBoxPlayNotificationSound_Click(sender As Object, e As RibbonControlEventArgs) Handles CheckBoxPlayNotificationSound.Click
+
+        If _PresentationProperties IsNot Nothing Then _PresentationProperties.PlayNotificationSound() = Me.CheckBoxPlayNotificationSound.Checked()
 
         Me.EventHandler.SetControls()
 
@@ -257,12 +271,12 @@ Public Class Ribbon1
 
     End Sub
 
-    Private Sub ButtonSetSound_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub ButtonSetSound_Click(sender As Object, e As RibbonControlEventArgs) Handles ButtonSetSound.Click
 
         If _PresentationProperties IsNot Nothing Then
             Dim objDialog As New Windows.Forms.OpenFileDialog
             With objDialog
-                .Title = "Select database for a shared counter"
+                .Title = "Select notification sound"
                 .Multiselect() = False
                 ' The dialog opens in the folder of the current sound, but only if that file still
                 ' exists.
@@ -314,7 +328,7 @@ Public Class Ribbon1
 
     End Sub
 
-    Private Sub ButtonTestSound_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub ButtonTestSound_Click(sender As Object, e As RibbonControlEventArgs) Handles ButtonTestSound.Click
 
         Try
             If _PresentationProperties IsNot Nothing AndAlso _PresentationProperties.NotificationSound IsNot Nothing Then

@@ -162,6 +162,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Friend Sub Changed()
             Saved = Microsoft.Office.Core.MsoTriState.msoFalse
         End Sub
+
+        ''' <summary>Closes the presentation and its window.</summary>
+        Public Sub Close()
+            Application.Presentations.Items.Remove(Me)
+            If Application.ActiveWindow IsNot Nothing AndAlso Application.ActiveWindow.Presentation Is Me Then Application.ActiveWindow = Nothing
+        End Sub
     End Class
 
     Public Class DocumentWindows

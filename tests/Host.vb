@@ -43,6 +43,11 @@ Public Class Host
         Return state
     End Function
 
+    ''' <summary>The ribbon's controls a user can use now, separators aside.</summary>
+    Public Function EnabledControls() As String()
+        Return Ribbon.Tabs.SelectMany(Function(t) t.Groups).SelectMany(Function(g) g.Items).Where(Function(c) c.Enabled AndAlso Not TypeOf c Is RibbonSeparator).Select(Function(c) c.Name).ToArray()
+    End Function
+
     ''' <summary>A new presentation whose window the user activates, with slides as given.</summary>
     Public Function NewPresentation(ParamArray slideLayouts() As PowerPoint.PpSlideLayout) As PowerPoint.Presentation
         Dim pres As PowerPoint.Presentation = PowerPoint.Presentations.Add()
@@ -51,6 +56,45 @@ Public Class Host
         Next
         pres.Windows(1).Activate()
         Return pres
+    End Function
+
+    ''' <summary>A user's click behind the licence: the control is enabled first.</summary>
+    Public Shared Sub Click(control As RibbonControl)
+        control.Enabled = True
+        CObj(control).PerformClick()
+    End Sub
+
+    ''' <summary>A user's typing behind the licence: the combo box is enabled first.</summary>
+    Public Shared Sub TypeInto(combo As RibbonComboBox, text As String)
+        combo.Enabled = True
+        combo.TypeText(text)
+    End Sub
+
+    ''' <summary>A one-second wave file.</summary>
+    Public Shared Function MakeWave(fileName As String) As String
+        Directory.CreateDirectory(Path.GetDirectoryName(fileName))
+        Using w As New BinaryWriter(File.Create(fileName))
+            w.Write("RIFF".ToCharArray()) : w.Write(36 + 16000) : w.Write("WAVEfmt ".ToCharArray())
+            w.Write(16) : w.Write(CShort(1)) : w.Write(CShort(1)) : w.Write(8000) : w.Write(16000) : w.Write(CShort(2)) : w.Write(CShort(16))
+            w.Write("data".ToCharArray()) : w.Write(16000) : w.Write(New Byte(15999) {})
+        End Using
+        Return fileName
+    End Function
+
+    ''' <summary>
+    ''' Whether the action plays a sound within a few seconds: stubs/asound.conf writes what is
+    ''' played to this file, anew for each sound.
+    ''' </summary>
+    Public Shared Function PlaysSound(action As Action) As Boolean
+        Const played As String = "/tmp/cp10-played-sound.raw"
+        My.Computer.Audio.Stop()
+        File.Delete(played)
+        action()
+        For i = 1 To 50
+            If File.Exists(played) AndAlso New FileInfo(played).Length > 0 Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return False
     End Function
 
     ''' <summary>Everything the support library has logged in this run.</summary>
@@ -94,6 +138,12 @@ Public Class User
     ''' <summary>Presses the button with this text, or the first button for Nothing.</summary>
     Public Shared Sub Press(window As Form, buttonText As String)
         Buttons(window).First(Function(b) buttonText Is Nothing OrElse b.Text = buttonText).PerformClick()
+    End Sub
+
+    ''' <summary>Types a file name into a file dialog and opens it.</summary>
+    Public Shared Sub ChooseFile(window As Form, fileName As String)
+        window.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+        Press(window, "Open")
     End Sub
 
     Public Shared Function Buttons(parent As Control) As IEnumerable(Of Button)
