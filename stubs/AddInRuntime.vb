@@ -39,6 +39,9 @@ Namespace Microsoft.Office.Tools
         Public Event Startup As EventHandler
         Public Event Shutdown As EventHandler
 
+        ''' <summary>The add-in's ribbons, which the host shows.</summary>
+        Public ReadOnly Property Ribbons As IReadOnlyList(Of RibbonBase)
+
         Protected Sub New(factory As Factory, serviceProvider As IServiceProvider, primaryCookie As String, identifier As String)
             _ServiceProvider = serviceProvider
         End Sub
@@ -54,7 +57,7 @@ Namespace Microsoft.Office.Tools
             Dim addIn As AddInBase = CType(Activator.CreateInstance(addInType, factory, New HostServices(application)), AddInBase)
             addIn.Initialize()
             addIn.InitializeDataBindings()
-            factory.GetRibbonFactory().LoadRibbons(addInAssembly)
+            addIn._Ribbons = factory.GetRibbonFactory().LoadRibbons(addInAssembly)
             addIn.FinishInitialization()
             Return addIn
         End Function
@@ -163,13 +166,14 @@ Namespace Microsoft.Office.Tools.Ribbon
         Private ReadOnly _Ribbons As New List(Of RibbonBase)
 
         ''' <summary>Creates each ribbon class of the add-in, as the runtime does, and raises its Load.</summary>
-        Friend Sub LoadRibbons(addInAssembly As Assembly)
+        Friend Function LoadRibbons(addInAssembly As Assembly) As IReadOnlyList(Of RibbonBase)
             For Each t As Type In addInAssembly.GetTypes().Where(Function(x) GetType(RibbonBase).IsAssignableFrom(x) AndAlso Not x.IsAbstract)
                 Dim ribbon As RibbonBase = CType(Activator.CreateInstance(t), RibbonBase)
                 _Ribbons.Add(ribbon)
                 ribbon.OnLoad()
             Next
-        End Sub
+            Return _Ribbons
+        End Function
 
         Friend Function GetRibbon(Of T As RibbonBase)() As T
             Return _Ribbons.OfType(Of T)().FirstOrDefault()

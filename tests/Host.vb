@@ -109,42 +109,48 @@ Public Class HostCollection
 End Class
 
 ''' <summary>
-''' Answers the modal windows the add-in opens, as a user would: a Windows Forms timer on the test's
-''' thread finds each new window, notes its title and message, and lets Answer act on it (by
-''' default it presses the window's first button).
+''' Answers the windows the add-in opens, as a user would: a Windows Forms timer on the test's
+''' thread takes the window on top, notes its title and message, and presses the button that
+''' Answer names (it may fill the window first); by default the window's first button.
 ''' </summary>
 Public Class User
     Implements IDisposable
 
     Public ReadOnly Seen As New List(Of String)
-    Private ReadOnly _Answer As Action(Of Form)
-    Private ReadOnly _Answered As New HashSet(Of Form)
+    Private ReadOnly _Answer As Func(Of Form, String)
+    Private _Pressing As Boolean
     Private WithEvents Clock As New Timer With {.Interval = 50}
 
-    Public Sub New(Optional answer As Action(Of Form) = Nothing)
-        _Answer = If(answer, Sub(f) Press(f, Nothing))
+    Public Sub New(answer As Func(Of Form, String))
+        _Answer = answer
         Clock.Start()
     End Sub
 
+    ''' <summary>Presses these buttons, one a window, in turn; then each window's first button.</summary>
+    Public Sub New(ParamArray presses() As String)
+        Me.New(AddressOf New Queue(Of String)(presses).NextOrNothing)
+    End Sub
+
     Private Sub Clock_Tick(sender As Object, e As EventArgs) Handles Clock.Tick
-        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not _Answered.Contains(x)).ToList()
-            _Answered.Add(f)
-            Dim message = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            Seen.Add(f.Text & ": " & If(message Is Nothing, "", message.GetValue(f)))
-            _Answer(f)
-        Next
+        Dim window = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.DialogResult = DialogResult.None)
+        If window Is Nothing OrElse _Pressing Then Return
+        Dim message = window.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Seen.Add(window.Text & ": " & If(message Is Nothing, "", message.GetValue(window)))
+        Dim buttonText As String = _Answer(window)
+        ' Pressed once this tick is over, so a window that the press opens is answered too.
+        _Pressing = True
+        window.BeginInvoke(New MethodInvoker(
+            Sub()
+                _Pressing = False
+                Buttons(window).First(Function(b) buttonText Is Nothing OrElse b.Text = buttonText).PerformClick()
+            End Sub))
     End Sub
 
-    ''' <summary>Presses the button with this text, or the first button for Nothing.</summary>
-    Public Shared Sub Press(window As Form, buttonText As String)
-        Buttons(window).First(Function(b) buttonText Is Nothing OrElse b.Text = buttonText).PerformClick()
-    End Sub
-
-    ''' <summary>Types a file name into a file dialog and opens it.</summary>
-    Public Shared Sub ChooseFile(window As Form, fileName As String)
+    ''' <summary>Types a file name into a file dialog; its button to press is Open.</summary>
+    Public Shared Function ChooseFile(window As Form, fileName As String) As String
         window.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
-        Press(window, "Open")
-    End Sub
+        Return "Open"
+    End Function
 
     Public Shared Function Buttons(parent As Control) As IEnumerable(Of Button)
         Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(AddressOf Buttons))
@@ -155,3 +161,10 @@ Public Class User
         Clock.Dispose()
     End Sub
 End Class
+
+Public Module QueueExtensions
+    <Runtime.CompilerServices.Extension>
+    Public Function NextOrNothing(presses As Queue(Of String), window As Form) As String
+        Return If(presses.Count > 0, presses.Dequeue(), Nothing)
+    End Function
+End Module

@@ -15,7 +15,7 @@ Public Class SoundTests
         Assert.True(_PresentationProperties.PlayNotificationSound)
         Assert.False(_PresentationProperties.PlayNumberNotification)
         Dim wave = Host.MakeWave(Path.Combine(Folder, "ding.wav"))
-        Using user As New User(Sub(w) User.ChooseFile(w, wave))
+        Using user As New User(Function(w) User.ChooseFile(w, wave))
             Host.Click(Host.Ribbon.ButtonSetSound)
             Assert.Equal({"Select notification sound: "}, user.Seen)
         End Using
@@ -28,7 +28,7 @@ Public Class SoundTests
         Host.NewPresentation()
         Dim missing = Path.Combine(Folder, "missing.wav")
         _PresentationProperties.NotificationSound = missing
-        Using user As New User(Sub(w) User.Press(w, "Cancel"))
+        Using user As New User("Cancel")
             Host.Click(Host.Ribbon.ButtonSetSound)
         End Using
         Assert.Equal(missing, _PresentationProperties.NotificationSound)
