@@ -842,7 +842,7 @@ Public NotInheritable Class CP10
             Try
                 PresentationProperties.CounterValue = Counter
                 Parent.JumpToFirstCounterSlide()
-                PresentationProperties.PlayNotification()
+                _PresentationProperties.PlayNotification()
             Catch ex As Exception
             Finally
             End Try

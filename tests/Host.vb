@@ -33,7 +33,7 @@ Public Class Host
     End Property
 
     ''' <summary>A control as the user sees it: enabled, its checked state or text, its list.</summary>
-    Public Shared Function Describe(control As RibbonControl) As String
+    Public Function Describe(control As RibbonControl) As String
         Dim state As String = If(control.Enabled, "on", "off")
         If TypeOf control Is RibbonCheckBox Then state &= " " & CType(control, RibbonCheckBox).Checked
         If TypeOf control Is RibbonComboBox Then
@@ -58,20 +58,39 @@ Public Class Host
         Return pres
     End Function
 
+    ''' <summary>A text box marked as counter by the add-in's own shape class.</summary>
+    Public Function CounterBox(sld As PowerPoint.Slide, text As String) As PowerPoint.Shape
+        Dim box As PowerPoint.Shape = sld.Shapes.AddTextbox(Microsoft.Office.Core.MsoTextOrientation.msoTextOrientationHorizontal, 0, 0, 100, 50)
+        box.TextFrame.TextRange.Text = text
+        Dim counter As New CounterPointShape(box) With {.CounterPointEnabled = True}
+        Return box
+    End Function
+
+    ''' <summary>
+    ''' Starts the slide show as the user does; the messages it shows are answered and returned (here
+    ''' one at least, since the mouse poll needs Windows).
+    ''' </summary>
+    Public Function StartShow(pres As PowerPoint.Presentation) As List(Of String)
+        Using user As New User
+            pres.SlideShowSettings.Run()
+            Return user.Seen
+        End Using
+    End Function
+
     ''' <summary>A user's click behind the licence: the control is enabled first.</summary>
-    Public Shared Sub Click(control As RibbonControl)
+    Public Sub Click(control As RibbonControl)
         control.Enabled = True
         CObj(control).PerformClick()
     End Sub
 
     ''' <summary>A user's typing behind the licence: the combo box is enabled first.</summary>
-    Public Shared Sub TypeInto(combo As RibbonComboBox, text As String)
+    Public Sub TypeInto(combo As RibbonComboBox, text As String)
         combo.Enabled = True
         combo.TypeText(text)
     End Sub
 
     ''' <summary>A one-second wave file.</summary>
-    Public Shared Function MakeWave(fileName As String) As String
+    Public Function MakeWave(fileName As String) As String
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
         Using w As New BinaryWriter(File.Create(fileName))
             w.Write("RIFF".ToCharArray()) : w.Write(36 + 16000) : w.Write("WAVEfmt ".ToCharArray())
@@ -85,7 +104,7 @@ Public Class Host
     ''' Whether the action plays a sound within a few seconds: stubs/asound.conf writes what is
     ''' played to this file, anew for each sound.
     ''' </summary>
-    Public Shared Function PlaysSound(action As Action) As Boolean
+    Public Function PlaysSound(action As Action) As Boolean
         Const played As String = "/tmp/cp10-played-sound.raw"
         My.Computer.Audio.Stop()
         File.Delete(played)
@@ -97,8 +116,32 @@ Public Class Host
         Return False
     End Function
 
+    ''' <summary>
+    ''' Runs the check while these wave files stand in the user's documents, each given by its
+    ''' folders and name, and removes afterwards what it made there.
+    ''' </summary>
+    Public Sub InDocuments(check As Action, ParamArray files As String()())
+        Dim documents As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+        Dim made As New List(Of String)
+        Try
+            For Each parts In files
+                For i = 1 To parts.Length
+                    Dim target As String = Path.Combine({documents}.Concat(parts.Take(i)).ToArray())
+                    If Directory.Exists(target) OrElse File.Exists(target) Then Continue For
+                    made.Add(target)
+                    If i < parts.Length Then Directory.CreateDirectory(target) Else MakeWave(target)
+                Next
+            Next
+            check()
+        Finally
+            For Each target In Enumerable.Reverse(made)
+                If File.Exists(target) Then File.Delete(target) Else Directory.Delete(target)
+            Next
+        End Try
+    End Sub
+
     ''' <summary>Everything the support library has logged in this run.</summary>
-    Public Shared Function Log() As String
+    Public Function Log() As String
         Return String.Concat(Directory.GetFiles(DataFolder, "*.log", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
     End Function
 End Class

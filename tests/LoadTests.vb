@@ -23,4 +23,23 @@ Public Class LoadTests
         Assert.Contains("License problem or period expired.", log)
         Assert.Contains("Startup finished", log)
     End Sub
+
+    <Fact>
+    Public Sub AnOlderPowerPointIsReportedAtTheStartAndLeavesEveryControlDisabled()
+        Host.PowerPoint.Version = "12.0"
+        Try
+            Using user As New User
+                Host.AddIn._Startup()
+                Assert.Equal(2, user.Seen.Count)
+                Assert.StartsWith(_ProgramName & ": This version of " & _ProgramGroupName & " does not support your version of Microsoft PowerPoint.", user.Seen(0))
+            End Using
+            Assert.Equal({"ButtonSound"}, Host.EnabledControls())
+            Assert.Equal(_ProgramGroupName, Host.Ribbon.TabCounterPoint.Label)
+        Finally
+            Host.PowerPoint.Version = "16.0"
+            Using user As New User
+                Host.AddIn._Startup()
+            End Using
+        End Try
+    End Sub
 End Class

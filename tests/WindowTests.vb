@@ -10,18 +10,10 @@ Public Class WindowTests
         Me.Host = host
     End Sub
 
-    ''' <summary>A text box marked as counter by the add-in's own shape class.</summary>
-    Public Shared Function CounterBox(sld As Slide, text As String) As Shape
-        Dim box As Shape = sld.Shapes.AddTextbox(MsoTextOrientation.msoTextOrientationHorizontal, 0, 0, 100, 50)
-        box.TextFrame.TextRange.Text = text
-        Dim counter As New CounterPointShape(box) With {.CounterPointEnabled = True}
-        Return box
-    End Function
-
     <Fact>
     Public Sub ActivatingAWindowShowsItsStoredSettingsAndCounterText()
         Dim pres As Presentation = Host.PowerPoint.Presentations.Add()
-        CounterBox(pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank), "7")
+        Host.CounterBox(pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank), "7")
         Dim stored As New CounterPointPresentation(pres) With {.CounterMinimumValue = 1, .CounterMaximumValue = 20, .OnUpdateJumpToFirstCounterSlide = True, .PlayNotificationSound = True}
         pres.Windows(1).Activate()
         Dim ribbon = Host.Ribbon
@@ -34,7 +26,7 @@ Public Class WindowTests
     <Fact>
     Public Sub WithResetOnTheWindowStartsAtTheMinimumAndWritesItIntoTheCounters()
         Dim pres As Presentation = Host.PowerPoint.Presentations.Add()
-        Dim box = CounterBox(pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank), "7")
+        Dim box = Host.CounterBox(pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank), "7")
         Dim stored As New CounterPointPresentation(pres) With {.CounterMinimumValue = 1, .ResetCounterWhenSlideShowStarts = True}
         pres.Windows(1).Activate()
         Assert.Equal("1", Host.Ribbon.ComboBoxCurrentValue.Text)
@@ -45,7 +37,7 @@ Public Class WindowTests
     <Fact>
     Public Sub SelectingAShapeOrItsTextShowsWhetherItIsACounter()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
-        Dim counter = CounterBox(pres.Slides(1), "0")
+        Dim counter = Host.CounterBox(pres.Slides(1), "0")
         Dim plain = pres.Slides(1).Shapes.AddTextbox(MsoTextOrientation.msoTextOrientationHorizontal, 0, 0, 100, 50)
         counter.Select()
         Assert.True(Host.Ribbon.CheckBoxUseAsCounter.Checked)
@@ -73,7 +65,7 @@ Public Class WindowTests
     <Fact>
     Public Sub TheRefusedLicenceTurnsTheCounterSettingsOffAgainAndLeavesMiscellaneous()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
-        CounterBox(pres.Slides(1), "0").Select()
+        Host.CounterBox(pres.Slides(1), "0").Select()
         Assert.Equal({"ButtonSound", "ButtonMiscWebsite", "ButtonMiscHelp", "ButtonMiscCheckForUpdates", "ButtonMiscAbout"}, Host.EnabledControls())
     End Sub
 
@@ -82,7 +74,7 @@ Public Class WindowTests
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
         Host.PowerPoint.Version = "12.0"
         Try
-            CounterBox(pres.Slides(1), "0").Select()
+            Host.CounterBox(pres.Slides(1), "0").Select()
             Assert.Equal({"ButtonSound"}, Host.EnabledControls())
             Assert.False(Host.Ribbon.CheckBoxUseAsCounter.Checked)
         Finally
@@ -93,7 +85,7 @@ Public Class WindowTests
     <Fact>
     Public Sub WithoutAPresentationNoShapeIsACounter()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
-        CounterBox(pres.Slides(1), "0").Select()
+        Host.CounterBox(pres.Slides(1), "0").Select()
         For Each open As Presentation In Host.PowerPoint.Presentations
             open.Close()
         Next
