@@ -154,12 +154,6 @@ Namespace Microsoft.Office.Tools.Ribbon
 
     Public Class RibbonControlEventArgs
         Inherits EventArgs
-
-        Public ReadOnly Property Control As RibbonControl
-
-        Public Sub New(control As RibbonControl)
-            Me.Control = control
-        End Sub
     End Class
 
     Public Class RibbonFactory
@@ -295,7 +289,7 @@ Namespace Microsoft.Office.Tools.Ribbon
 
         ''' <summary>A user's click; a disabled button takes none.</summary>
         Public Sub PerformClick()
-            If Enabled Then RaiseEvent Click(Me, New RibbonControlEventArgs(Me))
+            If Enabled Then RaiseEvent Click(Me, New RibbonControlEventArgs)
         End Sub
     End Class
 
@@ -310,7 +304,7 @@ Namespace Microsoft.Office.Tools.Ribbon
         Public Sub PerformClick()
             If Not Enabled Then Return
             Checked = Not Checked
-            RaiseEvent Click(Me, New RibbonControlEventArgs(Me))
+            RaiseEvent Click(Me, New RibbonControlEventArgs)
         End Sub
     End Class
 
@@ -327,7 +321,7 @@ Namespace Microsoft.Office.Tools.Ribbon
         Public Sub TypeText(value As String)
             If Not Enabled Then Return
             Text = value
-            RaiseEvent TextChanged(Me, New RibbonControlEventArgs(Me))
+            RaiseEvent TextChanged(Me, New RibbonControlEventArgs)
         End Sub
     End Class
 
