@@ -23,7 +23,7 @@ Public Class Host
             AddIn = CType(AddInBase.Load(GetType(CP10).Assembly, PowerPoint), CP10)
             LoadMessages = user.Seen
         End Using
-        RibbonAtLoad = Ribbon.Tabs.SelectMany(Function(t) t.Groups).SelectMany(Function(g) g.Items).ToDictionary(Function(c) c.Name, AddressOf Describe)
+        RibbonAtLoad = Controls().ToDictionary(Function(c) c.Name, AddressOf Describe)
     End Sub
 
     Public ReadOnly Property Ribbon As Ribbon1
@@ -43,9 +43,14 @@ Public Class Host
         Return state
     End Function
 
-    ''' <summary>The ribbon's controls a user can use now, separators aside.</summary>
+    ''' <summary>The ribbon's controls, separators aside.</summary>
+    Private Function Controls() As IEnumerable(Of RibbonControl)
+        Return Ribbon.Tabs.SelectMany(Function(t) t.Groups).SelectMany(Function(g) g.Items).Where(Function(c) Not TypeOf c Is RibbonSeparator)
+    End Function
+
+    ''' <summary>The ribbon's controls a user can use now.</summary>
     Public Function EnabledControls() As String()
-        Return Ribbon.Tabs.SelectMany(Function(t) t.Groups).SelectMany(Function(g) g.Items).Where(Function(c) c.Enabled AndAlso Not TypeOf c Is RibbonSeparator).Select(Function(c) c.Name).ToArray()
+        Return Controls().Where(Function(c) c.Enabled).Select(Function(c) c.Name).ToArray()
     End Function
 
     ''' <summary>A new presentation whose window the user activates, with slides as given.</summary>
@@ -171,8 +176,13 @@ Public Class User
 
     ''' <summary>Presses these buttons, one a window, in turn; then each window's first button.</summary>
     Public Sub New(ParamArray presses() As String)
-        Me.New(AddressOf New Queue(Of String)(presses).NextOrNothing)
+        Me.New(InTurn(presses))
     End Sub
+
+    Private Shared Function InTurn(presses() As String) As Func(Of Form, String)
+        Dim queue As New Queue(Of String)(presses)
+        Return Function(window) If(queue.Count > 0, queue.Dequeue(), Nothing)
+    End Function
 
     Private Sub Clock_Tick(sender As Object, e As EventArgs) Handles Clock.Tick
         Dim window = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.DialogResult = DialogResult.None)
@@ -204,10 +214,3 @@ Public Class User
         Clock.Dispose()
     End Sub
 End Class
-
-Public Module QueueExtensions
-    <Runtime.CompilerServices.Extension>
-    Public Function NextOrNothing(presses As Queue(Of String), window As Form) As String
-        Return If(presses.Count > 0, presses.Dequeue(), Nothing)
-    End Function
-End Module
