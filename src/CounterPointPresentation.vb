@@ -129,8 +129,9 @@ Public Class CounterPointPresentation
         End Get
         Set(value As Integer)
             WriteTag("PRESENTATIONPOINT COUNTERPOINT COUNTERMINIMUMVALUE", value)
-            ' Raising the minimum pulls the counter up to it. The maximum is not checked here.
-            If _CounterValue < value Then _CounterValue = value
+            ' Raising the minimum pulls the counter up to it, and the counter shapes show it. The
+            ' maximum is not checked here.
+            If _CounterValue < value Then CounterValue = value
         End Set
     End Property
 
@@ -146,8 +147,8 @@ Public Class CounterPointPresentation
             WriteTag("PRESENTATIONPOINT COUNTERPOINT COUNTERMAXIMUMVALUE", value)
             ' Lowering the maximum below the current counter resets it to the minimum, not to the
             ' new maximum. For example, with the counter at 80 and the maximum set to 50, the
-            ' counter becomes the minimum.
-            If _CounterValue > value Then _CounterValue = CounterMinimumValue()
+            ' counter becomes the minimum, and the counter shapes show it.
+            If _CounterValue > value Then CounterValue = CounterMinimumValue()
         End Set
     End Property
 

@@ -29,15 +29,19 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub MinimumAndMaximumAreStoredPullTheCounterIntoRangeAndRebuildTheList()
-        Dim pres = Host.NewPresentation()
-        Host.TypeInto(Host.Ribbon.ComboBoxCurrentValue, "50")
-        Host.TypeInto(Host.Ribbon.ComboBoxMaximum, "40")
-        Assert.Equal(40, Stored(pres).CounterMaximumValue)
+        Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
+        Dim counter = Host.CounterBox(pres.Slides(1), "0")
+        Host.TypeInto(Host.Ribbon.ComboBoxCurrentValue, "8")
+        Assert.Equal("8", counter.TextFrame.TextRange.Text)
+        Host.TypeInto(Host.Ribbon.ComboBoxMaximum, "5")
+        Assert.Equal(5, Stored(pres).CounterMaximumValue)
         Assert.Equal(0, _PresentationProperties.CounterValue)
-        Host.TypeInto(Host.Ribbon.ComboBoxMinimum, "10")
-        Assert.Equal(10, Stored(pres).CounterMinimumValue)
-        Assert.Equal(10, _PresentationProperties.CounterValue)
-        Assert.EndsWith(" 10 10-40", Host.Describe(Host.Ribbon.ComboBoxCurrentValue))
+        Assert.Equal("0", counter.TextFrame.TextRange.Text)
+        Host.TypeInto(Host.Ribbon.ComboBoxMinimum, "2")
+        Assert.Equal(2, Stored(pres).CounterMinimumValue)
+        Assert.Equal(2, _PresentationProperties.CounterValue)
+        Assert.Equal("2", counter.TextFrame.TextRange.Text)
+        Assert.EndsWith(" 2 2-5", Host.Describe(Host.Ribbon.ComboBoxCurrentValue))
     End Sub
 
     <Fact>

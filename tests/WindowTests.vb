@@ -13,8 +13,9 @@ Public Class WindowTests
     <Fact>
     Public Sub ActivatingAWindowShowsItsStoredSettingsAndCounterText()
         Dim pres As Presentation = Host.PowerPoint.Presentations.Add()
-        Host.CounterBox(pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank), "7")
+        Dim sld = pres.Slides.Add(1, PpSlideLayout.ppLayoutBlank)
         Dim stored As New CounterPointPresentation(pres) With {.CounterMinimumValue = 1, .CounterMaximumValue = 20, .OnUpdateJumpToFirstCounterSlide = True, .PlayNotificationSound = True}
+        Host.CounterBox(sld, "7")
         pres.Windows(1).Activate()
         Dim ribbon = Host.Ribbon
         Assert.Equal({"1", "20", "7"}, {ribbon.ComboBoxMinimum.Text, ribbon.ComboBoxMaximum.Text, ribbon.ComboBoxCurrentValue.Text})
