@@ -122,8 +122,8 @@ Module Program
 
     ''' <summary>
     ''' The window on top is shown on the console: its title, message, named fields and buttons. The
-    ''' person answers with a button's text, "file PATH" in a file dialog, or "set NAME VALUE" for a
-    ''' named field; at the end of the input the first button is pressed.
+    ''' person answers with a button's text or name, "file PATH" in a file dialog, or "set NAME VALUE"
+    ''' for a named field; at the end of the input the first button is pressed.
     ''' </summary>
     Private Sub AnswerWindows(sender As Object, e As EventArgs)
         Dim window = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.DialogResult = DialogResult.None)
@@ -137,11 +137,12 @@ Module Program
             Dim radio = TryCast(field, RadioButton)
             Console.WriteLine("    " & field.Name & ": " & If(checkable IsNot Nothing, checkable.Checked.ToString(), If(radio IsNot Nothing, radio.Checked.ToString(), field.Text.Replace(vbCrLf, " / "))))
         Next
-        Console.WriteLine("    buttons: " & String.Join(", ", buttons.Select(Function(b) b.Text)))
+        Console.WriteLine("    buttons: " & String.Join(", ", buttons.Select(Function(b) b.Text & If(b.Name = "", "", " (" & b.Name & ")"))))
         Do
             Console.Write("  answer> ")
             Dim answer As String = If(Console.ReadLine(), buttons(0).Text).Trim()
             Dim words() As String = answer.Split({" "c}, 3)
+            Dim pressed As Button = buttons.FirstOrDefault(Function(b) b.Text = answer OrElse (b.Name <> "" AndAlso b.Name = answer))
             If words(0) = "file" AndAlso words.Length > 1 Then
                 AllControls(window).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = answer.Substring(5)
             ElseIf words(0) = "set" AndAlso words.Length = 3 AndAlso fields.Any(Function(f) f.Name = words(1)) Then
@@ -155,17 +156,17 @@ Module Program
                 Else
                     field.Text = words(2)
                 End If
-            ElseIf buttons.Any(Function(b) b.Text = answer) Then
+            ElseIf pressed IsNot Nothing Then
                 ' Pressed once this tick is over, so a window that the press opens is answered too.
                 Pressing = True
                 window.BeginInvoke(New MethodInvoker(
                     Sub()
                         Pressing = False
-                        buttons.First(Function(b) b.Text = answer).PerformClick()
+                        pressed.PerformClick()
                     End Sub))
                 Exit Do
             Else
-                Console.WriteLine("    answer with a button's text, file PATH or set NAME VALUE")
+                Console.WriteLine("    answer with a button's text or name, file PATH or set NAME VALUE")
             End If
         Loop
     End Sub
