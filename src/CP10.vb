@@ -398,6 +398,10 @@ Public NotInheritable Class CP10
 
                         Next ' s
 
+                    Else
+                        ' A show without counters is left as it is: its clicks are PowerPoint's,
+                        ' so neither the mouse poll nor the idle timer starts.
+                        Exit Sub
                     End If
 
                     tmrMouseEvents = New System.Timers.Timer
@@ -644,7 +648,7 @@ Public NotInheritable Class CP10
     ''' Returns nonzero if the key is down now or was pressed since the previous call for the same
     ''' key. Callers here test only for nonzero, so a held button and a short click both count.
     ''' </summary>
-    Public Declare Auto Function GetAsyncKeyState Lib "user32.dll" (ByVal vKey As Long) As Short
+    Public Declare Auto Function GetAsyncKeyState Lib "user32.dll" (ByVal vKey As Integer) As Short
 
     Private Sub MouseClickedLeft()
         Try
@@ -700,6 +704,12 @@ Public NotInheritable Class CP10
                     SlideShow_LastCounterUpdate = Now
                 End If
             End If
+            frm.Dispose()
+            ' The clicks made in the dialog, the one that closed it too, are still "pressed since
+            ' the last call" for the next poll. They are thrown away here, as at show start.
+            GetAsyncKeyState(MouseButtons.LeftButton)
+            GetAsyncKeyState(MouseButtons.RightButton)
+            GetAsyncKeyState(MouseButtons.MiddleButton)
 
         Catch ex As Exception
         Finally

@@ -14,12 +14,13 @@ Public Class CounterPointPresentation
     Private _Presentation As PowerPoint.Presentation
     ''' <summary>
     ''' This initializer runs before the constructor sets _Presentation, so TagExists sees Nothing
-    ''' and the counter always starts at 0, not at the stored minimum.
+    ''' and it gives 0. The constructor sets the counter again to the stored minimum.
     ''' </summary>
     Private _CounterValue As Integer = CounterMinimumValue
 
     Public Sub New(ByVal Presentation As PowerPoint.Presentation)
         _Presentation = Presentation
+        _CounterValue = CounterMinimumValue
     End Sub
 
     ''' <summary>
@@ -321,7 +322,7 @@ Public Class CounterPointPresentation
                         da.Update(dt)
                     Else
                         dr = dt.Rows(0)
-                        If dr("value") <> value Then
+                        If IsDBNull(dr("Value")) OrElse dr("value") <> value Then
                             dr("Value") = value
                             da.Update(dt)
                         End If
@@ -348,7 +349,7 @@ Public Class CounterPointPresentation
     ''' <summary>
     ''' Wraps past the maximum to the minimum. For example, with 0..99, the value 99 becomes 100 and
     ''' then 0. The log line records 100, because it runs before the wrap. Errors are swallowed and
-    ''' the function then returns 0.
+    ''' the function then returns the counter as it stands.
     ''' </summary>
     Public Function IncrementValue() As Integer
         Try
@@ -359,6 +360,7 @@ Public Class CounterPointPresentation
             PlayNotification()
             Return _CounterValue
         Catch ex As Exception
+            Return _CounterValue
         End Try
     End Function
 
@@ -375,6 +377,7 @@ Public Class CounterPointPresentation
             PlayNotification()
             Return _CounterValue
         Catch ex As Exception
+            Return _CounterValue
         End Try
     End Function
 

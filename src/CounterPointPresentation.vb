@@ -9,8 +9,8 @@ Public Class CounterPointPresentation
 
     Private _Presentation As Microsoft.Office.Interop.PowerPoint.Presentation
     ''' <summary>
-    ''' This initializer runs before New assigns _Presentation, so TagExists sees Nothing and the
-    ''' counter always starts at 0 whatever minimum the presentation stores.
+    ''' This initializer runs before New assigns _Presentation, so TagExists sees Nothing and it
+    ''' gives 0. New sets the counter again to the minimum that the presentation stores.
     ''' </summary>
     Private _CounterValue As Integer = CounterMinimumValue()
     Private _Announcement As Thread
@@ -19,6 +19,7 @@ Public Class CounterPointPresentation
 
     Public Sub New(ByVal Presentation As Microsoft.Office.Interop.PowerPoint.Presentation)
         _Presentation = Presentation
+        _CounterValue = CounterMinimumValue()
     End Sub
 
     Public Function CounterPointEnabled() As Boolean
@@ -508,8 +509,9 @@ Public Class CounterPointPresentation
                         da.Update(dt)
                     Else
                         dr = dt.Rows(0)
-                        ' The update is skipped when the stored value already matches.
-                        If dr("value") <> value Then
+                        ' The update is skipped when the stored value already matches. A null
+                        ' value matches nothing.
+                        If IsDBNull(dr("Value")) OrElse dr("value") <> value Then
                             dr("Value") = value
                             da.Update(dt)
                         End If
@@ -548,10 +550,10 @@ Public Class CounterPointPresentation
             ' database. The sound is played afterwards, so the number file matches the new value.
             CounterValue = _CounterValue
             PlayNotification()
-            ' Any exception is swallowed, and the function then returns 0.
             Return _CounterValue
         Catch ex As Exception
-
+            ' Any exception is swallowed, and the function returns the counter as it stands.
+            Return _CounterValue
         End Try
     End Function
 
@@ -567,7 +569,7 @@ Public Class CounterPointPresentation
             PlayNotification()
             Return _CounterValue
         Catch ex As Exception
-
+            Return _CounterValue
         End Try
     End Function
 

@@ -427,6 +427,7 @@ Public Class Ribbon1
                 ' in the dialog apply to it directly.
                 .Properties = _PresentationProperties
                 .ShowDialog()
+                .Dispose()
             End With
         End If
 

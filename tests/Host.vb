@@ -73,7 +73,7 @@ Public Class Host
 
     ''' <summary>
     ''' Starts the slide show as the user does; the messages it shows are answered and returned (here
-    ''' one at least, since the mouse poll needs Windows).
+    ''' one at least for a counter show, since the mouse poll needs Windows).
     ''' </summary>
     Public Function StartShow(pres As PowerPoint.Presentation) As List(Of String)
         Using user As New User

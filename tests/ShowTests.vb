@@ -54,7 +54,8 @@ Public Class ShowTests
     <Fact>
     Public Sub AShowWithoutCountersIsLeftAsItIs()
         Dim pres = WithCounters(1)
-        Host.StartShow(pres)
+        ' No mouse poll starts either: here it would report that user32 is missing.
+        Assert.Empty(Host.StartShow(pres))
         Assert.Equal(PpSlideShowType.ppShowTypeSpeaker, pres.SlideShowSettings.ShowType)
         Assert.Equal(MsoTriState.msoTrue, pres.Slides(1).SlideShowTransition.AdvanceOnClick)
         pres.SlideShowWindow.View.Exit()

@@ -100,6 +100,13 @@ Public Class WindowTests
     Public Sub UseShapeAsCounterTagsTheShapeAndWritesTheCounterIntoIt()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
         Dim box = pres.Slides(1).Shapes.AddTextbox(MsoTextOrientation.msoTextOrientationHorizontal, 0, 0, 100, 50)
+        ' A window activated anew starts its counter at the stored minimum.
+        Dim stored As New CounterPointPresentation(pres) With {.CounterMinimumValue = 2}
+        pres.Windows(1).Activate()
+        box.Select()
+        Host.Click(Host.Ribbon.CheckBoxUseAsCounter)
+        Assert.Equal("2", box.TextFrame.TextRange.Text)
+        Host.Click(Host.Ribbon.CheckBoxUseAsCounter)
         Host.TypeInto(Host.Ribbon.ComboBoxCurrentValue, "5")
         box.Select()
         Host.Click(Host.Ribbon.CheckBoxUseAsCounter)
