@@ -474,7 +474,6 @@ Public NotInheritable Class CP10
         Try
 
             Dim sShapes As PowerPoint.Shape = Nothing
-            Dim pPres As PowerPoint.Presentation = Nothing
             Dim pSel As PowerPoint.Selection = Nothing
 
             ' On an unsupported version every control is disabled, including About, Help and
@@ -517,7 +516,6 @@ Public NotInheritable Class CP10
 
                 If Globals.CP10.Application.Presentations.Count > 0 Then
                     If Globals.CP10.Application.ActivePresentation IsNot Nothing Then
-                        pPres = Globals.CP10.Application.ActivePresentation
                         If Globals.CP10.Application.ActiveWindow.Selection IsNot Nothing Then
                             pSel = Globals.CP10.Application.ActiveWindow.Selection
                             _ShapeProperties = Nothing
@@ -535,7 +533,6 @@ Public NotInheritable Class CP10
                                     ' _ShapeProperties as Nothing and the checkbox unchecked.
                                     Select Case sShapes.Type
                                         Case Office.MsoShapeType.msoAutoShape, Office.MsoShapeType.msoTextBox, Office.MsoShapeType.msoSmartArt
-                                            _ShapeProperties = New CounterPointShape(sShapes)
                                             _ShapeProperties = New CounterPointShape(sShapes)
                                         Case Office.MsoShapeType.msoPlaceholder
                                             Select Case sShapes.PlaceholderFormat.ContainedType
@@ -624,12 +621,9 @@ Public NotInheritable Class CP10
     ''' </summary>
     Private Sub tmrMouseEvents_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmrMouseEvents.Elapsed
         Try
-            Dim LeftButton As Long = GetAsyncKeyState(MouseButtons.LeftButton)
-            If LeftButton <> 0 Then Call MouseClickedLeft()
-            Dim RightButton As Long = GetAsyncKeyState(MouseButtons.RightButton)
-            If RightButton <> 0 Then Call MouseClickedRight()
-            Dim MiddleButton As Long = GetAsyncKeyState(MouseButtons.MiddleButton)
-            If MiddleButton <> 0 Then Call MouseClickedMiddle()
+            If GetAsyncKeyState(MouseButtons.LeftButton) <> 0 Then Call MouseClickedLeft()
+            If GetAsyncKeyState(MouseButtons.RightButton) <> 0 Then Call MouseClickedRight()
+            If GetAsyncKeyState(MouseButtons.MiddleButton) <> 0 Then Call MouseClickedMiddle()
 
         Catch ex As Exception
         Finally
@@ -824,7 +818,6 @@ Public NotInheritable Class CP10
 
                 ' If we didn't find a slide, stay on the current slide.
                 If NextVisibleSlide = 0 Then
-                    NewSlide = 1
                     NextVisibleSlide = CurrentSlide
                 End If
             End If

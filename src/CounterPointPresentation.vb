@@ -90,7 +90,6 @@ Public Class CounterPointPresentation
     End Function
 
     Private Function TagExists(TagName As String) As Boolean
-        Dim Value As Object
         Dim Name As String
         Dim Count As Integer
         Dim i As Integer
@@ -100,7 +99,6 @@ Public Class CounterPointPresentation
             Count = _Presentation.Tags.Count
             For i = 1 To Count
                 Name = _Presentation.Tags.Name(i)
-                Value = _Presentation.Tags.Value(i)
                 If Name = TagName.ToUpper() Then
                     Return True
                 End If
@@ -626,10 +624,7 @@ Public Class CounterPointPresentation
     End Sub
 
     Friend Sub LoadToRibbon()
-        Dim r As Ribbon1
-
-        r = Globals.Ribbons.Ribbon1
-        With r
+        With Globals.Ribbons.Ribbon1
             .Minimum = CounterMinimumValue()
             .Maximum = CounterMaximumValue()
 

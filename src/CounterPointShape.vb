@@ -45,10 +45,8 @@ Public Class CounterPointShape
     End Function
     Private Function TagExists(ByVal TagName As String) As Boolean
         Dim TN As String
-        Dim TV As String
         For i As Integer = 1 To _Shape.Tags.Count
             TN = _Shape.Tags.Name(i)
-            TV = _Shape.Tags.Value(i)
             If TN = TagName.ToUpper() Then Return True
         Next
         Return False
