@@ -21,7 +21,7 @@ Public NotInheritable Class CP10
     Private WithEvents tmrMouseEvents As System.Timers.Timer
     Private WithEvents tmrCounterIdle As System.Timers.Timer
 
-    Private SlideShow_SlideShow As PowerPoint.SlideShowWindow
+    Private SlideShow_Window As PowerPoint.SlideShowWindow
     Private SlideShow_SaveState As Boolean
     ''' <summary>
     ''' Filled at show start with the text shapes marked as counters, keyed by slide index and shape
@@ -305,7 +305,7 @@ Public NotInheritable Class CP10
             If _PresentationProperties IsNot Nothing Then
                 With _PresentationProperties
                     If .CounterPointEnabled Then
-                        SlideShow_SlideShow = Wn
+                        SlideShow_Window = Wn
                         ' The settings forced below and the counter value mark the presentation as
                         ' changed. The Saved flag recorded here is put back at show end, so the
                         ' show alone does not cause a save prompt.
@@ -473,7 +473,7 @@ Public NotInheritable Class CP10
     Friend Sub SetControls()
         Try
 
-            Dim sShapes As PowerPoint.Shape = Nothing
+            Dim sShape As PowerPoint.Shape = Nothing
             Dim pSel As PowerPoint.Selection = Nothing
 
             ' On an unsupported version every control is disabled, including About, Help and
@@ -523,31 +523,31 @@ Public NotInheritable Class CP10
                                 ' For both shape and text selections, the first shape of the range
                                 ' is used.
                                 If pSel.Type = PowerPoint.PpSelectionType.ppSelectionShapes Then
-                                    sShapes = pSel.ShapeRange(1)
+                                    sShape = pSel.ShapeRange(1)
                                 ElseIf pSel.Type = PowerPoint.PpSelectionType.ppSelectionText Then
-                                    sShapes = pSel.ShapeRange(1)
+                                    sShape = pSel.ShapeRange(1)
                                 End If
-                                If sShapes IsNot Nothing Then
+                                If sShape IsNot Nothing Then
                                     ' Only autoshapes, text boxes, SmartArt, and placeholders
                                     ' holding one of those get properties. Any other type leaves
                                     ' _ShapeProperties as Nothing and the checkbox unchecked.
-                                    Select Case sShapes.Type
+                                    Select Case sShape.Type
                                         Case Office.MsoShapeType.msoAutoShape, Office.MsoShapeType.msoTextBox, Office.MsoShapeType.msoSmartArt
-                                            _ShapeProperties = New CounterPointShape(sShapes)
+                                            _ShapeProperties = New CounterPointShape(sShape)
                                         Case Office.MsoShapeType.msoPlaceholder
-                                            Select Case sShapes.PlaceholderFormat.ContainedType
+                                            Select Case sShape.PlaceholderFormat.ContainedType
                                                 Case Office.MsoShapeType.msoAutoShape, Office.MsoShapeType.msoTextBox, Office.MsoShapeType.msoSmartArt
-                                                    _ShapeProperties = New CounterPointShape(sShapes)
+                                                    _ShapeProperties = New CounterPointShape(sShape)
                                                 Case Else
-                                            End Select ' sShapes.PlaceholderFormat.ContainedType
+                                            End Select ' sShape.PlaceholderFormat.ContainedType
                                         Case Else
-                                    End Select ' sShapes.Type
+                                    End Select ' sShape.Type
                                     If _ShapeProperties IsNot Nothing Then
                                         With Globals.Ribbons.Ribbon1
                                             .CheckBoxUseAsCounter.Checked = _ShapeProperties.CounterPointEnabled
                                         End With ' Globals.Ribbons.Ribbon1
                                     End If ' Not _ShapeProperties Is Nothing
-                                End If ' Not sShapes Is Nothing
+                                End If ' Not sShape Is Nothing
 
                                 With Globals.Ribbons.Ribbon1
                                     .CheckBoxUseAsCounter.Enabled = True
@@ -674,8 +674,8 @@ Public NotInheritable Class CP10
             frm.TopMost = True
             ' The pointer is shown so the dialog can be used. The Finally block hides it again
             ' even if the dialog throws.
-            If SlideShow_SlideShow.View.PointerType <> PowerPoint.PpSlideShowPointerType.ppSlideShowPointerArrow Then
-                SlideShow_SlideShow.View.PointerType = PowerPoint.PpSlideShowPointerType.ppSlideShowPointerArrow
+            If SlideShow_Window.View.PointerType <> PowerPoint.PpSlideShowPointerType.ppSlideShowPointerArrow Then
+                SlideShow_Window.View.PointerType = PowerPoint.PpSlideShowPointerType.ppSlideShowPointerArrow
             End If
 
             ' The new value is applied only on OK and only if it differs from the current one. The
@@ -708,8 +708,8 @@ Public NotInheritable Class CP10
         Catch ex As Exception
         Finally
             Try
-                If SlideShow_SlideShow.View.PointerType <> PowerPoint.PpSlideShowPointerType.ppSlideShowPointerAlwaysHidden Then
-                    SlideShow_SlideShow.View.PointerType = PowerPoint.PpSlideShowPointerType.ppSlideShowPointerAlwaysHidden
+                If SlideShow_Window.View.PointerType <> PowerPoint.PpSlideShowPointerType.ppSlideShowPointerAlwaysHidden Then
+                    SlideShow_Window.View.PointerType = PowerPoint.PpSlideShowPointerType.ppSlideShowPointerAlwaysHidden
                 End If
             Catch ex As Exception
             End Try
@@ -724,14 +724,14 @@ Public NotInheritable Class CP10
     Private Sub JumpToFirstCounterSlide()
         Try
             If _PresentationProperties.OnUpdateJumpToFirstCounterSlide Then
-                If SlideShow_SlideShow IsNot Nothing Then
+                If SlideShow_Window IsNot Nothing Then
                     If SlideShow_CounterSlides IsNot Nothing Then
                         For Each s As PowerPoint.Slide In SlideShow_CounterSlides
-                            SlideShow_SlideShow.View.GotoSlide(s.SlideIndex, Office.MsoTriState.msoTrue)
+                            SlideShow_Window.View.GotoSlide(s.SlideIndex, Office.MsoTriState.msoTrue)
                             Exit For
                         Next ' s
                     End If ' Not SlideShow_CounterSlides Is nothing
-                End If ' Not SlideShow_SlideShow Is Nothing
+                End If ' Not SlideShow_Window Is Nothing
             End If ' .OnUpdateJumpToFirstCounterSlide
         Catch ex As Exception
         End Try
@@ -776,10 +776,10 @@ Public NotInheritable Class CP10
 
             ' After hiding, the show may be on a slide that is now hidden. In that case it moves
             ' to the next visible slide, as found below.
-            Dim s2 As PowerPoint.Slide = SlideShow_SlideShow.Presentation.Slides(SlideShow_SlideShow.View.CurrentShowPosition)
+            Dim s2 As PowerPoint.Slide = SlideShow_Window.Presentation.Slides(SlideShow_Window.View.CurrentShowPosition)
             If s2.SlideShowTransition.Hidden <> Office.MsoTriState.msoFalse Then
-                Dim i As Integer = NextVisibleSlide(SlideShow_SlideShow.Presentation, SlideShow_SlideShow.View.CurrentShowPosition)
-                SlideShow_SlideShow.View.GotoSlide(i, Office.MsoTriState.msoTrue)
+                Dim i As Integer = NextVisibleSlide(SlideShow_Window.Presentation, SlideShow_Window.View.CurrentShowPosition)
+                SlideShow_Window.View.GotoSlide(i, Office.MsoTriState.msoTrue)
             End If
         Catch ex As Exception
         End Try

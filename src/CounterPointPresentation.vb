@@ -60,12 +60,12 @@ Public Class CounterPointPresentation
         Dim Name As String
         Dim Count As Integer
         Dim i As Integer
-        Dim Success As Boolean
+        Dim TryAgainLater As Boolean
 
-        Success = True
+        TryAgainLater = True
         ' Only an RPC_E_SERVERCALL_RETRYLATER failure repeats the whole scan. There is no pause
         ' and no retry limit, and any other exception is rethrown to the caller.
-        Do While Success
+        Do While TryAgainLater
             Try
                 Count = _Presentation.Tags.Count
                 For i = 1 To Count
@@ -77,7 +77,7 @@ Public Class CounterPointPresentation
                         Return Value
                     End If
                 Next
-                Success = False
+                TryAgainLater = False
             Catch ex As Exception
                 If Not ex.message.contains("RPC_E_SERVERCALL_RETRYLATER") Then
                     Throw ex

@@ -44,10 +44,10 @@ Public Class CounterPointShape
         Return Nothing
     End Function
     Private Function TagExists(ByVal TagName As String) As Boolean
-        Dim TN As String
+        Dim Name As String
         For i As Integer = 1 To _Shape.Tags.Count
-            TN = _Shape.Tags.Name(i)
-            If TN = TagName.ToUpper() Then Return True
+            Name = _Shape.Tags.Name(i)
+            If Name = TagName.ToUpper() Then Return True
         Next
         Return False
     End Function

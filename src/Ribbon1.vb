@@ -298,9 +298,9 @@ Public Class Ribbon1
     ''' </summary>
     Private Sub PopulateCurrentValue(ByVal min As Integer, ByVal max As Integer, ByVal current As Integer)
         If min > max Then
-            Dim intDummy As Integer = min
+            Dim intSwap As Integer = min
             min = max
-            max = intDummy
+            max = intSwap
         End If
         With Me.ComboBoxCurrentValue
             .Items.Clear()
