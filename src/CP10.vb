@@ -185,7 +185,7 @@ Public NotInheritable Class CP10
                 End Try
 
                 Try
-                    LogMessageToFile("Microsoft PowerPoint version: " & Globals.CP10.Application.Version.ToString)
+                    LogMessageToFile("Microsoft PowerPoint version: " & Globals.CP10.Application.Version)
                     If PowerPointVersionOK() = False Then
                         Dim tMsg As String = "This version of " & _ProgramGroupName & " does not support your version of Microsoft PowerPoint. Check your installation. "
                         LogMessageToFile(tMsg)
@@ -792,8 +792,8 @@ Public NotInheritable Class CP10
     ''' </summary>
     Private Function NextVisibleSlide(ByVal pres As PowerPoint.Presentation, ByVal CurrentSlide As Integer) As Integer
         Try
-            Dim NewSlide As Long
-            Dim I As Double
+            Dim NewSlide As Integer
+            Dim I As Integer
 
             ' Try the next slides.
             NewSlide = CurrentSlide + 1

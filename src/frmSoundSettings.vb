@@ -50,7 +50,7 @@ Public Class frmSoundSettings
             ButtonBrowseSound.Enabled = RadioButtonPlaySingleSound.Checked And CheckBoxUseSoundNotification.Checked
             ButtonTestSound.Enabled = RadioButtonPlaySingleSound.Checked And CheckBoxUseSoundNotification.Checked
 
-            RadioButtonPlayCounterSound.Enabled = CheckBoxUseSoundNotification.Checked And CheckBoxUseSoundNotification.Checked
+            RadioButtonPlayCounterSound.Enabled = CheckBoxUseSoundNotification.Checked
             LabelFolder.Enabled = RadioButtonPlayCounterSound.Checked And CheckBoxUseSoundNotification.Checked
             TextBoxFolder.Enabled = RadioButtonPlayCounterSound.Checked And CheckBoxUseSoundNotification.Checked
             ButtonBrowseFolder.Enabled = RadioButtonPlayCounterSound.Checked And CheckBoxUseSoundNotification.Checked
