@@ -1,4 +1,4 @@
-''' <summary>Job 1: PowerPoint loads the add-in.</summary>
+''' <summary>PowerPoint loads the add-in.</summary>
 <Collection("Host")>
 Public Class LoadTests
     Private ReadOnly Host As Host

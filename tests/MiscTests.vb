@@ -1,4 +1,4 @@
-''' <summary>Jobs 13, 14 and 18: About; the website, help and update pages; unloading.</summary>
+''' <summary>About; the website, help and update pages; unloading.</summary>
 <Collection("Host")>
 Public Class MiscTests
     Private ReadOnly Host As Host

@@ -1,7 +1,7 @@
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.PowerPoint
 
-''' <summary>The rules of CounterPointPresentation and CounterPointShape that the jobs rest on.</summary>
+''' <summary>The rules of CounterPointPresentation and CounterPointShape that the ribbon and the show rest on.</summary>
 <Collection("Host")>
 Public Class PresentationTests
     Private ReadOnly Host As Host

@@ -1,7 +1,7 @@
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.PowerPoint
 
-''' <summary>Jobs 5 to 10: the counter settings on the ribbon, and the combo boxes' rules.</summary>
+''' <summary>The counter settings on the ribbon, and the combo boxes' rules.</summary>
 <Collection("Host")>
 Public Class SettingsTests
     Private ReadOnly Host As Host
@@ -82,7 +82,7 @@ Public Class SettingsTests
         Assert.Equal("2", Host.Ribbon.ComboBoxCurrentValue.Text)
     End Sub
 
-    ''' <summary>Job 8, without a database file: none may exist here (see README).</summary>
+    ''' <summary>The shared counter's database, without a database file: none may exist here (see README).</summary>
     <Fact>
     Public Sub TheDatabaseSettingAndPathAreStoredAndAMissingFileIsSkipped()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)

@@ -1,7 +1,7 @@
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.PowerPoint
 
-''' <summary>Jobs 15 to 17, with 9 and 10 during the show: the counter slide show.</summary>
+''' <summary>The counter slide show, with the idle hiding and the jump to the first counter slide during it.</summary>
 <Collection("Host")>
 Public Class ShowTests
     Private ReadOnly Host As Host

@@ -1,4 +1,4 @@
-''' <summary>Jobs 11 and 12: the notification sound on the ribbon and in the sound settings dialog.</summary>
+''' <summary>The notification sound on the ribbon and in the sound settings dialog.</summary>
 <Collection("Host")>
 Public Class SoundTests
     Private ReadOnly Host As Host

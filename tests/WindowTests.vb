@@ -1,7 +1,7 @@
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.PowerPoint
 
-''' <summary>Jobs 2 and 3: a presentation window becomes active; the selection changes.</summary>
+''' <summary>A presentation window becomes active; the selection changes.</summary>
 <Collection("Host")>
 Public Class WindowTests
     Private ReadOnly Host As Host
@@ -95,7 +95,7 @@ Public Class WindowTests
         Assert.Contains("ButtonMiscAbout", Host.EnabledControls())
     End Sub
 
-    ''' <summary>Job 4: Use shape as counter.</summary>
+    ''' <summary>Use shape as counter.</summary>
     <Fact>
     Public Sub UseShapeAsCounterTagsTheShapeAndWritesTheCounterIntoIt()
         Dim pres = Host.NewPresentation(PpSlideLayout.ppLayoutBlank)
